@@ -38,14 +38,16 @@ Public Class VjoyTests
     Public Sub SlotsToJoy_SendsTheSlotFileToTheDevice()
         Using map = MemoryMappedFile.CreateFromFile(Path.Combine(Path.GetTempPath(), "TaltaNia.slots"), FileMode.OpenOrCreate, Nothing, 4000),
               slots = map.CreateViewAccessor()
+            ' Writes all 17 slots of device 1 (8 axes, 1 POV, 8 buttons) from FirstSlot on.
+            Dim feed = Sub(values As Single())
+                           For i = 0 To 16
+                               slots.Write(4 * (FirstSlot + i), values(i))
+                           Next
+                           SlotsToJoy()
+                       End Sub
             FirstSlot = 1
             ConnectJoystick(1)
-            ' Axes in slots 1-8, POV 1 in 9, buttons 1 and 2 in 10 and 11.
-            Dim values As Single() = {1000, 0, 200, 0, 0, 0, 0, 1000, 2, 501, 500}
-            For i = 0 To values.Length - 1
-                slots.Write(4 * (i + 1), values(i))
-            Next
-            SlotsToJoy()
+            feed({1000, 0, 200, 0, 0, 0, 0, 1000, 2, 501, 500, 0, 0, 0, 0, 0, 0})
             Dim report = vJoy.LastReport(1)
             Assert.Equal(32767, report.AxisX)
             Assert.Equal(6553, report.AxisZ)
@@ -55,10 +57,7 @@ Public Class VjoyTests
 
             ' All of it moves with FirstSlot; a POV slot of 0 is sent as centered.
             FirstSlot = 100
-            slots.Write(4 * 100, 200.0F)
-            slots.Write(4 * 108, 0.0F)
-            slots.Write(4 * 110, 600.0F)
-            SlotsToJoy()
+            feed({200, 0, 0, 0, 0, 0, 0, 0, 0, 0, 600, 0, 0, 0, 0, 0, 0})
             report = vJoy.LastReport(1)
             Assert.Equal(6553, report.AxisX)
             Assert.Equal(UInteger.MaxValue, report.bHats)
