@@ -195,8 +195,8 @@ Module Module_Vjoy
         Dim SlotIndex As Integer = FirstSlot
         Dim ID As Integer
 
-        ' Set Btn
-        Dim Btn As UInteger = 0
+        ' Set Btn: a 32-bit word for each 32 buttons, sent as Buttons and ButtonsEx1-3
+        Dim Btn(3) As UInteger
 
         ' Set Position data of the vJoy Device
         ' X
@@ -254,15 +254,18 @@ Module Module_Vjoy
             If ContValue > 0 Then Write_bHats(iReport, ID, ContValue) Else Write_bHats(iReport, ID, UInteger.MaxValue)
         Next
 
-        ' Bit 0 holds button 1. A slot value above 500 presses the button, and exactly 500 leaves
-        ' it released.
+        ' Bit 0 of Btn(0) holds button 1, bit 0 of Btn(1) button 33. A slot value above 500 presses
+        ' the button, and exactly 500 leaves it released.
         For ID = 0 To nButtons - 1
-            If Slots.ReadSlot(SlotIndex) > 500 Then Btn += 1UI << ID
+            If Slots.ReadSlot(SlotIndex) > 500 Then Btn(ID \ 32) += 1UI << (ID Mod 32)
             SlotIndex += 1
         Next
 
         ' Send data to vJoy device
-        iReport.Buttons = Btn
+        iReport.Buttons = Btn(0)
+        iReport.ButtonsEx1 = Btn(1)
+        iReport.ButtonsEx2 = Btn(2)
+        iReport.ButtonsEx3 = Btn(3)
         joystick.UpdateVJD(JoyID, iReport)
     End Sub
 

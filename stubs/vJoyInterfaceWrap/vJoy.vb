@@ -28,11 +28,11 @@ Public Class vJoy
     Public Structure JoystickState
         Public bDevice As Byte
         Public AxisX, AxisY, AxisZ, AxisXRot, AxisYRot, AxisZRot, Slider, Dial As Integer
-        Public Buttons, bHats, bHatsEx1, bHatsEx2, bHatsEx3 As UInteger
+        Public Buttons, bHats, bHatsEx1, bHatsEx2, bHatsEx3, ButtonsEx1, ButtonsEx2, ButtonsEx3 As UInteger
 
         Public Overrides Function ToString() As String
-            Return String.Format("vJoy {0}: X {1} Y {2} Z {3} Rx {4} Ry {5} Rz {6} Slider {7} Dial {8} POVs {9} {10} {11} {12} Buttons {13:X8}",
-                                 bDevice, AxisX, AxisY, AxisZ, AxisXRot, AxisYRot, AxisZRot, Slider, Dial, bHats, bHatsEx1, bHatsEx2, bHatsEx3, Buttons)
+            Return String.Format("vJoy {0}: X {1} Y {2} Z {3} Rx {4} Ry {5} Rz {6} Slider {7} Dial {8} POVs {9} {10} {11} {12} Buttons {16:X8}{15:X8}{14:X8}{13:X8}",
+                                 bDevice, AxisX, AxisY, AxisZ, AxisXRot, AxisYRot, AxisZRot, Slider, Dial, bHats, bHatsEx1, bHatsEx2, bHatsEx3, Buttons, ButtonsEx1, ButtonsEx2, ButtonsEx3)
         End Function
     End Structure
 
@@ -46,7 +46,7 @@ Public Class vJoy
                                         HID_USAGES.HID_USAGE_RY, HID_USAGES.HID_USAGE_RZ, HID_USAGES.HID_USAGE_SL0, HID_USAGES.HID_USAGE_SL1,
                                         HID_USAGES.HID_USAGE_POV},
                                .Buttons = 8, .ContPovs = 1}},
-        {2UI, New Device With {.Axes = {HID_USAGES.HID_USAGE_X, HID_USAGES.HID_USAGE_Y, HID_USAGES.HID_USAGE_Z}, .Buttons = 4}}}
+        {2UI, New Device With {.Axes = {HID_USAGES.HID_USAGE_X, HID_USAGES.HID_USAGE_Y, HID_USAGES.HID_USAGE_Z}, .Buttons = 40}}}
 
     ' Ownership is the driver's, not one object's: a new vJoy object sees what another acquired.
     Private Shared ReadOnly Owned As New HashSet(Of UInteger)

@@ -24,7 +24,7 @@ Public Class VjoyTests
         Form.num_JoyID.Value = 2
         Assert.False(Owned(1))
         Assert.Contains("vJoy device 2 acquired", Form.txt_Info.Text)
-        Assert.Contains("Number of buttons            4", Form.txt_Info.Text)
+        Assert.Contains("Number of buttons            40", Form.txt_Info.Text)
         Assert.DoesNotContain("POV 1", Form.txt_Info.Text)
 
         Form.num_FirstSlot.Value = 11
@@ -38,9 +38,9 @@ Public Class VjoyTests
     Public Sub SlotsToJoy_SendsTheSlotFileToTheDevice()
         Using map = MemoryMappedFile.CreateFromFile(Path.Combine(Path.GetTempPath(), "TaltaNia.slots"), FileMode.OpenOrCreate, Nothing, 4000),
               slots = map.CreateViewAccessor()
-            ' Writes all 17 slots of device 1 (8 axes, 1 POV, 8 buttons) from FirstSlot on.
+            ' Writes all slots of the device (device 1: 8 axes, 1 POV, 8 buttons) from FirstSlot on.
             Dim feed = Sub(values As Single())
-                           For i = 0 To 16
+                           For i = 0 To values.Length - 1
                                slots.Write(4 * (FirstSlot + i), values(i))
                            Next
                            SlotsToJoy()
@@ -62,6 +62,16 @@ Public Class VjoyTests
             Assert.Equal(6553, report.AxisX)
             Assert.Equal(UInteger.MaxValue, report.bHats)
             Assert.Equal(2UI, report.Buttons)
+
+            ' Device 2 (8 axis slots, 40 buttons): button 33 is bit 0 of ButtonsEx1.
+            ConnectJoystick(2)
+            Dim device2(47) As Single
+            device2(8) = 1000
+            device2(40) = 1000
+            feed(device2)
+            report = vJoy.LastReport(2)
+            Assert.Equal(1UI, report.Buttons)
+            Assert.Equal(1UI, report.ButtonsEx1)
         End Using
     End Sub
 
