@@ -204,7 +204,7 @@ Module Module_Vjoy
         joystick.GetVJDAxisMax(JoyID, HID_USAGES.HID_USAGE_X, lMax)
         ' The X axis maximum scales every axis, so slot values 0-1000 map onto 0..lMax. For
         ' example, lMax = 32000 gives Fact = 32, and a slot value of 500 becomes 16000.
-        Dim Fact As Single = CSng(lMax) / 1000.0F
+        Dim Fact As Single = lMax / 1000.0F
         '
         ' NOTE: It is important to make sure that the 
         '       value that is assigned to the axis does not
